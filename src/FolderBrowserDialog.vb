@@ -1,6 +1,6 @@
 Option Strict On
 Option Explicit On
-Class FolderBrowserDialog
+Public Class FolderBrowserDialog
 'Property Variables:
 Private m_SelectedPath As String
 Private BrowseInfo As TypeBrowseInfo
