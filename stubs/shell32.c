@@ -9,7 +9,8 @@
 /* TypeBrowseInfo as the class marshals it: its handles are Integer. */
 struct BrowseInfo { int owner, root; char *displayName, *description; int flags, lpfn; char *lParam; int image; };
 
-static char *paths[64]; /* id n holds paths[n - 1] */
+#define IDS 64
+static char *paths[IDS]; /* id n holds paths[n - 1] */
 
 int SHBrowseForFolderA(struct BrowseInfo *info)
 {
@@ -31,21 +32,21 @@ int SHBrowseForFolderA(struct BrowseInfo *info)
             fprintf(stderr, "Cannot make %s: %s\n", line, strerror(errno));
         else break;
     }
-    for (id = 1; id < 64 && paths[id - 1]; id++);
+    for (id = 1; id < IDS && paths[id - 1]; id++);
     paths[id - 1] = realpath(line, NULL);
     return id;
 }
 
 int SHGetPathFromIDListA(int id, char *path)
 {
-    if (id < 1 || id > 64 || !paths[id - 1]) return 0;
+    if (id < 1 || id > IDS || !paths[id - 1]) return 0;
     strcpy(path, paths[id - 1]);
     return 1;
 }
 
 void CoTaskMemFree(int id)
 {
-    if (id < 1 || id > 64) return;
+    if (id < 1 || id > IDS) return;
     free(paths[id - 1]);
     paths[id - 1] = NULL;
 }
