@@ -20,17 +20,17 @@ End Enum
 ''' <summary>
 ''' The "A" aliases take ANSI strings, matching how Declare passes String arguments.
 ''' </summary>
-Private Declare Function SHBrowseForFolder Lib "SHELL32.DLL" Alias "SHBrowseForFolderA" (ByRef lpBrowseInfo As TypeBrowseInfo) As Integer
-Private Declare Function SHGetPathFromIDList Lib "SHELL32.DLL" Alias "SHGetPathFromIDListA" (ByVal pidl As Integer, ByVal pszPath As String) As Integer
-Private Declare Sub CoTaskMemFree Lib "OLE32.DLL" (ByVal pv_Renamed As Integer)
+Private Declare Function SHBrowseForFolder Lib "SHELL32.DLL" Alias "SHBrowseForFolderA" (ByRef lpBrowseInfo As TypeBrowseInfo) As IntPtr
+Private Declare Function SHGetPathFromIDList Lib "SHELL32.DLL" Alias "SHGetPathFromIDListA" (ByVal pidl As IntPtr, ByVal pszPath As String) As Integer
+Private Declare Sub CoTaskMemFree Lib "OLE32.DLL" (ByVal pv_Renamed As IntPtr)
 'Structures needed for SHBrowseForFolder:
 Private Structure TypeBrowseInfo
-Dim OwnerHandle As Integer
-Dim Root As Integer
+Dim OwnerHandle As IntPtr
+Dim Root As IntPtr
 Dim DisplayName As String
 Dim Description As String
 Dim Flags As BifOptions
-Dim lpfn As Integer
+Dim lpfn As IntPtr
 Dim lParam As String
 Dim iImage As Integer
 End Structure
@@ -108,13 +108,13 @@ End Sub
 ''' Passing 0 opens the dialog with no owner window.
 ''' </summary>
 Public Function ShowDialog(Optional ByVal hOwnerHandle As Integer = 0) As Boolean
-    Dim RetVal As Integer
+    Dim RetVal As IntPtr
     Dim sBuffer As String
-    BrowseInfo.OwnerHandle = hOwnerHandle
+    BrowseInfo.OwnerHandle = New IntPtr(hOwnerHandle)
     RetVal = SHBrowseForFolder(BrowseInfo)
     ' A zero return means the user cancelled. The function then returns False and leaves
     ' SelectedPath unchanged.
-    If RetVal <> 0 Then 'Now a User selected a directory
+    If RetVal <> IntPtr.Zero Then 'Now a User selected a directory
         ' The buffer is filled with null characters and sized well beyond any path the call
         ' can write, so a terminating null always follows the copied path.
         sBuffer = New String(Chr(0), 65536)

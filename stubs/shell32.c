@@ -6,17 +6,15 @@
 #include <sys/stat.h>
 #include <unistd.h>
 
-/* TypeBrowseInfo as the class marshals it: its handles are Integer. */
-struct BrowseInfo { int owner, root; char *displayName, *description; int flags, lpfn; char *lParam; int image; };
+/* TypeBrowseInfo in the shell's layout: handles and item id lists are pointers. */
+struct BrowseInfo { void *owner, *root; char *displayName, *description; int flags; void *lpfn; char *lParam; int image; };
 
-#define IDS 64
-static char *paths[IDS]; /* id n holds paths[n - 1] */
-
-int SHBrowseForFolderA(struct BrowseInfo *info)
+/* The item id list handed out is the chosen full path, allocated here and freed by CoTaskMemFree. */
+char *SHBrowseForFolderA(struct BrowseInfo *info)
 {
     char line[4096];
     struct stat st;
-    int n, id, there;
+    int n, there;
     if (info->description) fprintf(stderr, "%s\n", info->description);
     for (;;) {
         fputs("Path (empty to cancel): ", stderr);
@@ -32,21 +30,17 @@ int SHBrowseForFolderA(struct BrowseInfo *info)
             fprintf(stderr, "Cannot make %s: %s\n", line, strerror(errno));
         else break;
     }
-    for (id = 1; id < IDS && paths[id - 1]; id++);
-    paths[id - 1] = realpath(line, NULL);
-    return id;
+    return realpath(line, NULL);
 }
 
-int SHGetPathFromIDListA(int id, char *path)
+int SHGetPathFromIDListA(char *id, char *path)
 {
-    if (id < 1 || id > IDS || !paths[id - 1]) return 0;
-    strcpy(path, paths[id - 1]);
+    if (!id) return 0;
+    strcpy(path, id);
     return 1;
 }
 
-void CoTaskMemFree(int id)
+void CoTaskMemFree(void *id)
 {
-    if (id < 1 || id > IDS) return;
-    free(paths[id - 1]);
-    paths[id - 1] = NULL;
+    free(id);
 }
