@@ -22,7 +22,7 @@ End Enum
 ''' </summary>
 Private Declare Function SHBrowseForFolder Lib "SHELL32.DLL" Alias "SHBrowseForFolderA" (ByRef lpBrowseInfo As TypeBrowseInfo) As IntPtr
 Private Declare Function SHGetPathFromIDList Lib "SHELL32.DLL" Alias "SHGetPathFromIDListA" (ByVal pidl As IntPtr, ByVal pszPath As String) As Integer
-Private Declare Sub CoTaskMemFree Lib "OLE32.DLL" (ByVal pv_Renamed As IntPtr)
+Private Declare Sub CoTaskMemFree Lib "OLE32.DLL" (ByVal pv As IntPtr)
 'Structures needed for SHBrowseForFolder:
 Private Structure TypeBrowseInfo
 Dim OwnerHandle As IntPtr
