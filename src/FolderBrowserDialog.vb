@@ -88,7 +88,7 @@ Public WriteOnly Property ShowFiles() As Boolean
     End Set
 End Property
 
-Private Sub Class_Initialize_Renamed()
+Private Sub SetDefaultFlags()
     '"Turn on" the newui flag by default, because it provides a nicer dialog box
     ' "Turn on" the flag that forces users to select a file system directory
     ' "Turn off" the flag that sends out network resources
@@ -102,7 +102,7 @@ End Sub
 ''' </summary>
 Public Sub New()
     MyBase.New()
-    Class_Initialize_Renamed()
+    SetDefaultFlags()
 End Sub
 ''' <summary>
 ''' Passing 0 opens the dialog with no owner window.
